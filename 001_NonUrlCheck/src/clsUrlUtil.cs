@@ -15,7 +15,7 @@ namespace NonUrlCheck
     /// These static helpers map URLs to save paths and rewrite links in saved HTML or CSS to
     /// relative local links, keeping the detected text encoding.
     /// </summary>
-    class clsUrlUtil
+    public class clsUrlUtil
     {
         [DebuggerNonUserCode]
         public clsUrlUtil()
