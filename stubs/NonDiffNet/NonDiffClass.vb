@@ -25,7 +25,7 @@ Public Class NonDiffClass
                 j += 1
                 Continue Do
             End If
-            ' 最も近い同期点(syncCnt行続けて一致、または両方の末尾まで一致)を探す
+            ' 最も近い同期点(syncCnt行続けて一致、またはどちらかの末尾まで一致)を探す
             Dim i2 As Integer = a.Length
             Dim j2 As Integer = b.Length
             For d As Integer = 1 To (a.Length - i) + (b.Length - j) - 1
@@ -73,7 +73,7 @@ Public Class NonDiffClass
             r += 1
             If r >= syncCnt Then Return True
         Loop
-        Return r > 0 AndAlso i + r = a.Length AndAlso j + r = b.Length
+        Return r > 0 AndAlso (i + r = a.Length OrElse j + r = b.Length)
     End Function
 
     Private Shared Function SplitLines(ByVal text As String) As String()
