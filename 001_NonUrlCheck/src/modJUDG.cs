@@ -1,3 +1,5 @@
+using System;
+
 namespace NonUrlCheck
 {
     /// <summary>
@@ -56,22 +58,25 @@ namespace NonUrlCheck
             { return esc ? "JIS" : "SJIS"; }
 
             // 0x80以上のバイトが各規則にどれだけ合うか(多バイト文字のバイトは2点、半角カナは1点)
-            int utf8 = ScoreUtf8(dat), sjis = ScoreSjis(dat), euc = ScoreEuc(dat);
+            int utf8 = ScoreMultiByte(dat, b => b >= 0xC2 && b <= 0xDF ? 2 : b >= 0xE0 && b <= 0xEF ? 3 : b >= 0xF0 && b <= 0xF4 ? 4 : 0, 0x80, 0xBF);
+            // EUC: SS2は半角カナ、SS3は補助漢字(3バイト)
+            int euc = ScoreMultiByte(dat, b => b == 0x8E ? 2 : b == 0x8F ? 3 : b >= 0xA1 && b <= 0xFE ? 2 : 0, 0xA1, 0xFE);
+            int sjis = ScoreSjis(dat);
             if (utf8 >= sjis && utf8 >= euc)
             { return "UTF8"; }
             return euc >= sjis ? "EUC" : "SJIS";
         }
 
-        static int ScoreUtf8(byte[] dat)
+        // 先頭バイトから決まる長さの並びで、後続バイトが trailLo..trailHi に収まるものを数える
+        static int ScoreMultiByte(byte[] dat, Func<byte, int> seqLen, byte trailLo, byte trailHi)
         {
             int score = 0;
             for (int i = 0; i < dat.Length; i++)
             {
-                byte b = dat[i];
-                if (b < 0x80) { continue; }
-                int len = b >= 0xC2 && b <= 0xDF ? 2 : b >= 0xE0 && b <= 0xEF ? 3 : b >= 0xF0 && b <= 0xF4 ? 4 : 0;
+                if (dat[i] < 0x80) { continue; }
+                int len = seqLen(dat[i]);
                 int n = 1;
-                while (len > 0 && n < len && i + n < dat.Length && dat[i + n] >= 0x80 && dat[i + n] <= 0xBF)
+                while (len > 0 && n < len && i + n < dat.Length && dat[i + n] >= trailLo && dat[i + n] <= trailHi)
                 { n++; }
                 if (len > 0 && n == len)
                 {
@@ -96,27 +101,6 @@ namespace NonUrlCheck
                 {
                     score += 4;
                     i++;
-                }
-            }
-            return score;
-        }
-
-        static int ScoreEuc(byte[] dat)
-        {
-            int score = 0;
-            for (int i = 0; i < dat.Length; i++)
-            {
-                byte b = dat[i];
-                if (b < 0x80) { continue; }
-                // SS2:半角カナ、SS3:補助漢字(3バイト)
-                int len = b == 0x8E ? 2 : b == 0x8F ? 3 : b >= 0xA1 && b <= 0xFE ? 2 : 0;
-                int n = 1;
-                while (len > 0 && n < len && i + n < dat.Length && dat[i + n] >= 0xA1 && dat[i + n] <= 0xFE)
-                { n++; }
-                if (len > 0 && n == len)
-                {
-                    score += 2 * len;
-                    i += len - 1;
                 }
             }
             return score;
