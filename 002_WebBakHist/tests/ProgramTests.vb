@@ -46,11 +46,10 @@ Public Class ProgramTests
     End Function
 
     ' 一覧で選んだファイルを開き、そのフォームを返す
-    Private Function OpenDiff(Of T As Form)(ByVal name As String, ByVal button As Button) As T
+    Private Function OpenDiff(Of T As Form)(ByVal name As String) As T
         Dim main As frmMain = OpenMain()
         main.dgvLIST.CurrentCell = main.dgvLIST.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("clmFIL").Value) = name).Cells(0)
-        button = If(button Is Nothing, main.btnTextDiff, main.btnViewDiff)
-        button.PerformClick()
+        If GetType(T) Is GetType(frmViewDiff) Then main.btnViewDiff.PerformClick() Else main.btnTextDiff.PerformClick()
         Pump(800)
         Return Application.OpenForms.OfType(Of T)().Single()
     End Function
@@ -118,7 +117,7 @@ Public Class ProgramTests
     Public Sub TextDiff_ShowsNumberedMarkedRowsOfJapanesePages()
         Save(oldDir, "p.html", Encoding.GetEncoding("shift_jis").GetBytes("<p>日本語</p>" & vbCrLf & "<p>古い行</p>" & vbCrLf & "end" & vbCrLf))
         Save(newDir, "p.html", Encoding.GetEncoding("euc-jp").GetBytes("<p>日本語</p>" & vbLf & "<p>新しい行</p>" & vbLf & "end" & vbLf & "added" & vbLf))
-        Dim frm As frmTextDiff = OpenDiff(Of frmTextDiff)("p.html", Nothing)
+        Dim frm As frmTextDiff = OpenDiff(Of frmTextDiff)("p.html")
         Assert.Equal({"|1|<p>日本語</p>|1|<p>日本語</p>", "UPD|2|<p>古い行</p>|2|<p>新しい行</p>", "|3|end|3|end", "ADD|||4|added"}, Rows(frm))
         Assert.Equal(Color.FromArgb(187, 255, 255), frm.dgvCOMP.Rows(1).Cells(0).Style.BackColor)
         Assert.Equal(Color.FromArgb(255, 187, 187), frm.dgvCOMP.Rows(3).Cells(0).Style.BackColor)
@@ -141,7 +140,7 @@ Public Class ProgramTests
         b2(40) = 255
         Save(oldDir, "a.bin", b1)
         Save(newDir, "a.bin", b2)
-        Dim frm As frmTextDiff = OpenDiff(Of frmTextDiff)("a.bin", Nothing)
+        Dim frm As frmTextDiff = OpenDiff(Of frmTextDiff)("a.bin")
         Dim r() As String = Rows(frm)
         Assert.Equal(4, r.Length)
         Assert.Equal("|1|000102030405060708090A0B0C0D0E0F101112131415161718191A1B1C1D1E1F|1|000102030405060708090A0B0C0D0E0F101112131415161718191A1B1C1D1E1F", r(0))
@@ -154,7 +153,7 @@ Public Class ProgramTests
     Public Sub Optimize_KeepsTheListWithFewestMarks()
         Save(oldDir, "s.txt", Encoding.ASCII.GetBytes("a\nx\n}\ny\nb\nold\n".Replace("\n", vbLf)))
         Save(newDir, "s.txt", Encoding.ASCII.GetBytes("a\nnew0\np\n}\nq\nb\n".Replace("\n", vbLf)))
-        Dim frm As frmTextDiff = OpenDiff(Of frmTextDiff)("s.txt", Nothing)
+        Dim frm As frmTextDiff = OpenDiff(Of frmTextDiff)("s.txt")
         Assert.Equal(5, frm.DiffCnt(Marks(frm)))
         frm.btnSaiteki.PerformClick()
         Assert.Equal(4, frm.DiffCnt(Marks(frm)))
@@ -173,7 +172,7 @@ Public Class ProgramTests
     Public Sub ViewDiff_OpensForTheSelectedFileAndShowsBothPaths()
         Save(oldDir, "v.html", {60})
         Save(newDir, "v.html", {62})
-        Dim frm As frmViewDiff = OpenDiff(Of frmViewDiff)("v.html", New Button)
+        Dim frm As frmViewDiff = OpenDiff(Of frmViewDiff)("v.html")
         Assert.Equal(oldDir & "\v.html", frm.txtFpathOLD.Text)
         Assert.Equal(newDir & "\v.html", frm.txtFpathNEW.Text)
     End Sub
