@@ -41,9 +41,8 @@ Public Class frmMain
         Dim ClassNM As String = stTrace.GetFrame(0).GetMethod().ReflectedType.FullName
         Dim FuncNM As String = stTrace.GetFrame(0).GetMethod().Name
         Try
-            ' GetFList cuts pt.Length + 1 characters, so the folders go without a trailing separator.
-            Dim pt1 As String = txtPathOLD.Text.TrimEnd("\"c, "/"c)
-            Dim pt2 As String = txtPathNEW.Text.TrimEnd("\"c, "/"c)
+            Dim pt1 As String = FolderPath(txtPathOLD)
+            Dim pt2 As String = FolderPath(txtPathNEW)
             Dim compList() As String = clsFolComp.FolderCompare(pt1, clsFolComp.GetFList(pt1), pt2, clsFolComp.GetFList(pt2))
 
             'クリア
@@ -73,8 +72,8 @@ Public Class frmMain
                 frm = New frmViewDiff
             End If
             frm.pathURL = ""
-            frm.pathOLD = txtPathOLD.Text.TrimEnd("\"c, "/"c) & "\"
-            frm.pathNEW = txtPathNEW.Text.TrimEnd("\"c, "/"c) & "\"
+            frm.pathOLD = FolderPath(txtPathOLD) & "\"
+            frm.pathNEW = FolderPath(txtPathNEW) & "\"
             frm.pathURP = ""
             frm.pathFIL = CStr(dgvLIST.CurrentRow.Cells("clmFIL").Value)
             frm.Show()
@@ -98,6 +97,11 @@ Public Class frmMain
             SystemError(ClassNM & "." & FuncNM, ex)
         End Try
     End Sub
+
+    ' GetFList cuts pt.Length + 1 characters, so a folder is handed on without a trailing separator.
+    Private Function FolderPath(ByVal txt As TextBox) As String
+        Return txt.Text.TrimEnd("\"c, "/"c)
+    End Function
 
 #Region "システムエラー関数"
     Private Sub SystemError(ByVal funcnm As String, ByVal ex As Exception)
