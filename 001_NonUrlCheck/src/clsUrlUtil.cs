@@ -48,11 +48,11 @@ namespace NonUrlCheck
             // クエリー文字列をローカル版に変換
             // (以下は同じクエリー文字列を持つURLを元に個別の編集を行うため)
             rque1 = neta.Query;
-            // neta.Query keeps its leading "?". The replacement at line 91 therefore swaps the
-            // whole "?..." tail of rel_fil for its file-safe form.
+            // neta.Query keeps its leading "?" and its escapes, while rel_fil is decoded, so the
+            // decoded query is what the replacement below finds and swaps for its file-safe form.
             rque2 = QueryToLocal(rque1);
             if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(rque1, rque2, false) != 0)
-            { rel_fil = Microsoft.VisualBasic.Strings.Replace(rel_fil, rque1, rque2, 1, -1, Microsoft.VisualBasic.CompareMethod.Binary); }
+            { rel_fil = Microsoft.VisualBasic.Strings.Replace(rel_fil, HttpUtility.UrlDecode(rque1), rque2, 1, -1, Microsoft.VisualBasic.CompareMethod.Binary); }
 
             fpath = savDir + "\\" + rel_fil;
             fpath = Microsoft.VisualBasic.Strings.Replace(fpath, "/", @"\", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);
@@ -79,9 +79,9 @@ namespace NonUrlCheck
         public static byte[] ChgLocalUrl(string url, string topDir, string savDir, string defIdx, byte[] dat, string ctp, Microsoft.VisualBasic.Collection chgList)
         {
             byte[] rt = dat;
-            // This must be the full path before RelFilQue and the climb below, or the exact
-            // comparison against DirectoryInfo.FullName would never match.
-            savDir = Path.GetFullPath(savDir);
+            // This must be the full path, without a trailing separator, before RelFilQue and the
+            // climb below, or the exact comparison against DirectoryInfo.FullName would never match.
+            savDir = Path.GetFullPath(Path.Combine(savDir, "."));
 
             // These must be assigned before they are passed by ref.
             string fpath, rel_fil, r_que1, r_que2;

@@ -34,6 +34,7 @@ public class UrlUtilTests : IDisposable
     {
         Assert.Equal(save + "/example.com/a/index.html", SavePath("http://example.com/a/"));
         Assert.Equal(save + "/example.com/list.cgi_id=5_p=2", SavePath("http://example.com/list.cgi?id=5&p=2"));
+        Assert.Equal(save + "/example.com/s.cgi_q=a%20b+c", SavePath("http://example.com/s.cgi?q=a%20b+c"));
         Assert.Throws<ArgumentException>(() => SavePath("http://example.com/%2e%2e/%2e%2e/out.html"));
     }
 
@@ -53,9 +54,12 @@ public class UrlUtilTests : IDisposable
     [Fact]
     public void ChgLocalUrl_RewritesCssUrls()
     {
-        var rt = clsUrlUtil.ChgLocalUrl("http://example.com/css/s.css", "http://example.com/", save, "index.html",
-            Encoding.ASCII.GetBytes("body{background:url(http://example.com/bg.png)}"), "text/css", null);
-        Assert.Equal("body{background:url(../../example.com/bg.png)}", Encoding.ASCII.GetString(rt));
+        foreach (var dir in new[] { save, save + Path.DirectorySeparatorChar })
+        {
+            var rt = clsUrlUtil.ChgLocalUrl("http://example.com/css/s.css", "http://example.com/", dir, "index.html",
+                Encoding.ASCII.GetBytes("body{background:url(http://example.com/bg.png)}"), "text/css", null);
+            Assert.Equal("body{background:url(../../example.com/bg.png)}", Encoding.ASCII.GetString(rt));
+        }
     }
 
     [Fact]
