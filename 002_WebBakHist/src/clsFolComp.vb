@@ -19,6 +19,8 @@ Public Class clsFolComp
             If System.IO.File.Exists(pt) Then
                 ReDim Preserve fLs(0)
                 fLs(0) = pt
+                ' A file's name is given relative to its own folder.
+                pt = System.IO.Path.GetDirectoryName(pt)
             ElseIf System.IO.Directory.Exists(pt) Then
                 ' The trailing backslash marks the root as a directory entry, so the loop below
                 ' drops it.
@@ -47,7 +49,7 @@ Public Class clsFolComp
                 une = ""
                 unaj = ""
                 ReDim Preserve rtLs(UBound(rtLs) + 1)
-                fl = fl.Substring(pt.Length + 1)
+                fl = fl.Substring(pt.TrimEnd("\"c, "/"c).Length + 1)
                 rtLs(UBound(rtLs)) = fl & vbTab & une & vbTab & unaj
             End If
         Next i

@@ -98,7 +98,7 @@ Public Class frmMain
         End Try
     End Sub
 
-    ' GetFList cuts pt.Length + 1 characters, so a folder is handed on without a trailing separator.
+    ' A folder is handed on without a trailing separator, and the diff forms get it with exactly one.
     Private Function FolderPath(ByVal txt As TextBox) As String
         Return txt.Text.TrimEnd("\"c, "/"c)
     End Function

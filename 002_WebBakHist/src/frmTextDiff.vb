@@ -523,7 +523,7 @@ Public Class frmTextDiff
             Dim i As Integer
 
             For i = 0 To dgvCOMP.Rows.Count - 1
-                If Not chkDiffNomi.Checked Or dgvCOMP.Rows(i).Cells("clmUPD").Value Is Nothing Or dgvCOMP.Rows(i).Cells("clmUPD").Value <> "" Then
+                If Not chkDiffNomi.Checked Or (dgvCOMP.Rows(i).Cells("clmUPD").Value IsNot Nothing AndAlso dgvCOMP.Rows(i).Cells("clmUPD").Value <> "") Then
                     'すべて表示
                     dgvCOMP.Rows(i).Visible = True
                 Else

@@ -111,6 +111,9 @@ Public Class ProgramTests
         Dim frm As frmMain = OpenMain()
         Dim list = frm.dgvLIST.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value) & ":" & CStr(r.Cells(1).Value))
         Assert.Equal({"DEL:del.txt", ":same.txt", "ADD:" & Path.Combine("sub", "add.txt"), ":" & Path.Combine("sub", "keep.txt"), "UPD:upd.txt"}, list)
+        ' 末尾に区切りのあるフォルダ、ファイルそのもの
+        Assert.Equal(clsFolComp.GetFList(oldDir), clsFolComp.GetFList(oldDir & Path.DirectorySeparatorChar))
+        Assert.Equal({"upd.txt" & vbTab & vbTab}, clsFolComp.GetFList(Path.Combine(oldDir, "upd.txt")))
     End Sub
 
     <Fact>
@@ -147,6 +150,9 @@ Public Class ProgramTests
         Assert.StartsWith("UPD|2|", r(1))
         Assert.StartsWith("|3|", r(2))
         Assert.Equal("UPD|4|60616263|4|606162636465666768696A6B6C6D", r(3))
+        frm.chkDiffNomi.Checked = False
+        frm.chkDiffNomi.Checked = True
+        Assert.Equal({False, True, False, True}, Visible(frm))
     End Sub
 
     <Fact>
