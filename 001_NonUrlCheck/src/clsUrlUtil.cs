@@ -295,7 +295,7 @@ namespace NonUrlCheck
                     }
                     var edp = html.IndexOf(">", stp);
                     if (edp < 0)
-                    { edp = html.Length; }
+                    { edp = html.Length - 1; }
                     if (stp >= 0 & checked(edp - stp + 1) > 0)
                     {
                         rt = html.Substring(stp, checked(edp - stp + 1));

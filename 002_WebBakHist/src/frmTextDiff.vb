@@ -488,7 +488,7 @@ Public Class frmTextDiff
                 'METAタグを抽出
                 ePOS = html.IndexOf(">", sPOS)
                 ' An unclosed tag runs to the end of the text.
-                If ePOS < 0 Then ePOS = html.Length
+                If ePOS < 0 Then ePOS = html.Length - 1
                 If sPOS >= 0 And (ePOS - sPOS + 1) > 0 Then
                     CharSet = html.Substring(sPOS, ePOS - sPOS + 1)
                     'タグの中から「content」を探す

@@ -200,7 +200,7 @@ Public Class frmViewDiff
 
                 posClose = html.IndexOf(">", posMeta)   'metaタグの終了位置
                 ' An unterminated tag is taken to the end of the text.
-                If posClose < 0 Then posClose = html.Length
+                If posClose < 0 Then posClose = html.Length - 1
                 If posMeta >= 0 And posClose - posMeta + 1 > 0 Then
 
 
