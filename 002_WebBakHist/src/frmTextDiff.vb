@@ -1,16 +1,3 @@
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
-#Disable Warning BC42105 ' 関数から値が返されることのないことを推論しました
 Option Explicit On
 
 Imports System.IO
