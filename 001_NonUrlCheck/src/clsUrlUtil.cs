@@ -376,21 +376,18 @@ namespace NonUrlCheck
         {
 
             var strReplaceUrl = new StringBuilder(htm_org);  // =htm_org
-            var src2Sping = new StringBuilder(src);    // =src
+            var srcBuf = new StringBuilder(src);    // =src
 
-            string ltr;
-            ltr = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(0);
             int len;
 
             var stp = 0;
-            int lll = Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(ltr);
-            var ptr = IndexOfUrl(strReplaceUrl, src2Sping, stp, ref lll);
-            ltr = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(lll);
+            int matchLen = 0;
+            var ptr = IndexOfUrl(strReplaceUrl, srcBuf, stp, ref matchLen);
             while (ptr >= 0)
             {
-                stp = checked((int)Math.Round(ptr + Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(ltr)));
+                stp = checked(ptr + matchLen);
                 var rs = false;
-                for (var i = 0; i <= Microsoft.VisualBasic.Information.UBound((Array)sep1, 1); i++)
+                for (var i = 0; i < sep1.Length; i++)
                 {
                     len = sep1[i].Length;
                     var ret1 = strReplaceUrl.ToString(0, ptr);
@@ -408,14 +405,14 @@ namespace NonUrlCheck
                     // With an empty sep2 array rs stays true, and only the left separator decides.
                     // A sep2 of { "" } always matches, because an empty string equals any
                     // zero-length cut, so src is replaced as a prefix.
-                    if (Microsoft.VisualBasic.Information.UBound((Array)sep2, 1) >= 0)
+                    if (sep2.Length > 0)
                     { rs = false; }
-                    for (var i = 0; i <= Microsoft.VisualBasic.Information.UBound((Array)sep2, 1); i++)
+                    for (var i = 0; i < sep2.Length; i++)
                     {
                         len = sep2[i].Length;
                         // TrimStart with no characters trims whitespace, so a separator after
-                        // blanks also counts. Line 393 does the same on the left.
-                        var ret1 = strReplaceUrl.ToString((int)Math.Round(ptr + Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(ltr)), (int)Math.Round(strReplaceUrl.Length - (ptr + Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(ltr))));
+                        // blanks also counts. The left side is checked the same way.
+                        var ret1 = strReplaceUrl.ToString(ptr + matchLen, strReplaceUrl.Length - (ptr + matchLen));
                         var ret2 = ret1.TrimStart(new char[] { });
                         if (ret1.Length >= len) { ret1 = ret1.Substring(0, len); }
                         if (ret2.Length >= len) { ret2 = ret2.Substring(0, len); }
@@ -428,16 +425,14 @@ namespace NonUrlCheck
                 }
                 if (rs)
                 {
-                    strReplaceUrl.Remove(ptr, Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(ltr));
+                    strReplaceUrl.Remove(ptr, matchLen);
                     strReplaceUrl.Insert(ptr, dst);
                     // The search resumes after dst, so a dst that itself contains src is not
-                    // replaced again. Without a replacement, line 387 skips past the match.
+                    // replaced again. Without a replacement, the search resumes after the match.
                     stp = checked(ptr + dst.Length);
                 }
 
-                lll = Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(ltr);
-                ptr = IndexOfUrl(strReplaceUrl, src2Sping, stp, ref lll);
-                ltr = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(lll);
+                ptr = IndexOfUrl(strReplaceUrl, srcBuf, stp, ref matchLen);
             }
 
             return strReplaceUrl.ToString();
@@ -446,7 +441,7 @@ namespace NonUrlCheck
 
         }
         // 指定された文字列を検索(ヒットできるものは引いて返す)
-        public static int IndexOfUrl(StringBuilder html_org, StringBuilder src, int stp, ref int lll)
+        public static int IndexOfUrl(StringBuilder html_org, StringBuilder src, int stp, ref int matchLen)
         {
             // An empty src never matches, because isFound stays false. So ReplaceUrl with an empty
             // src changes nothing.
@@ -470,8 +465,8 @@ namespace NonUrlCheck
                         chr = html_org[ptr];
                         // An entity whose ";" lies within 10 characters counts as its single
                         // decoded character. For "&amp;" the pointer moves 4 and then 1 more, so
-                        // lll covers all 5 characters and the caller removes the whole entity.
-                        if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(chr), "&", false) == 0)
+                        // matchLen covers all 5 characters and the caller removes the whole entity.
+                        if (chr == '&')
                         {
                             var hikaku = 10;
                             if (hikaku > checked(html_org.Length - ptr))
@@ -481,7 +476,7 @@ namespace NonUrlCheck
                             if (x >= 0)
                             {
                                 ptr = checked(ptr + x);
-                                chr = Microsoft.VisualBasic.CompilerServices.Conversions.ToChar(HttpUtility.HtmlDecode(tm).Substring(0, 1));
+                                chr = HttpUtility.HtmlDecode(tm)[0];
                             }
                         }
                         if (chr == src[j])
@@ -499,7 +494,7 @@ namespace NonUrlCheck
                         break;
                 }
                 if (isFound)
-                { lll = checked(ptr - i); return i; }
+                { matchLen = checked(ptr - i); return i; }
             }
             return -1;
         }
