@@ -1,10 +1,5 @@
 using System;
-using System.Collections.Generic;
-using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using Microsoft.VisualBasic.ApplicationServices;
-using System.Diagnostics;
-using System.Windows.Forms;
 using System.Text;
 using System.Web;
 using System.IO;
@@ -17,11 +12,6 @@ namespace NonUrlCheck
     /// </summary>
     public class clsUrlUtil
     {
-        [DebuggerNonUserCode]
-        public clsUrlUtil()
-        {
-        }
-
         // URL(http:// or https:// or file://)からローカルディレクトリ/ファイル名/QUERYを分離する(不適合文字はアンダーバーに変換する)
         // URL:変換対象URL
         // savDir:Save先トップディレクトリ
@@ -42,7 +32,7 @@ namespace NonUrlCheck
             rel_fil = HttpUtility.UrlDecode(rel_fil);
 
             // 最後に "/"があったらデフォルトインデックスを付加
-            if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(rel_fil.Substring(checked(rel_fil.Length - 1)), "/", false) == 0)
+            if (rel_fil.Substring(checked(rel_fil.Length - 1)) == "/")
             { rel_fil += defIdx; }
 
             // クエリー文字列をローカル版に変換
@@ -51,13 +41,13 @@ namespace NonUrlCheck
             // neta.Query keeps its leading "?" and its escapes, while rel_fil is decoded, so the
             // decoded query is what the replacement below finds and swaps for its file-safe form.
             rque2 = QueryToLocal(rque1);
-            if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(rque1, rque2, false) != 0)
-            { rel_fil = Microsoft.VisualBasic.Strings.Replace(rel_fil, HttpUtility.UrlDecode(rque1), rque2, 1, -1, Microsoft.VisualBasic.CompareMethod.Binary); }
+            if (rque1 != rque2)
+            { rel_fil = rel_fil.Replace(HttpUtility.UrlDecode(rque1), rque2); }
 
             fpath = savDir + "\\" + rel_fil;
-            fpath = Microsoft.VisualBasic.Strings.Replace(fpath, "/", @"\", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);
+            fpath = fpath.Replace("/", @"\");
             // A single Replace pass is not repeated, so three backslashes in a row become two.
-            fpath = Microsoft.VisualBasic.Strings.Replace(fpath, @"\\", @"\", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);
+            fpath = fpath.Replace(@"\\", @"\");
 
             // Save先がトップディレクトリの外に出ないことを確認する
             var baseDir = Path.GetFullPath(savDir + "\\");
@@ -104,7 +94,7 @@ namespace NonUrlCheck
                 // The comparison is exact and case-sensitive, so savDir must be spelled as fpath's
                 // ancestor. RelFilQue built fpath from this same full savDir and keeps it inside,
                 // so the climb ends. For save\a\b\x.html, lpath becomes "../../".
-                while (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(savDir, fi.FullName, false) != 0)
+                while (savDir != fi.FullName)
                 {
                     lpath += "../";
                     fi = fi.Parent;
@@ -125,46 +115,42 @@ namespace NonUrlCheck
                 var src = "";
                 var cod = modJUDG.JudgeCode(ref dat, true);
                 var cset = "";
-                if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "SJIS", false) == 0)
+                if (cod == "SJIS")
                 { src = System.Text.Encoding.GetEncoding("SHIFT-JIS").GetString(dat); }
-                else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "JIS", false) == 0)
+                else if (cod == "JIS")
                 { src = System.Text.Encoding.GetEncoding("ISO-2022-JP").GetString(dat); }
-                else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "EUC", false) == 0)
+                else if (cod == "EUC")
                 {
                     // The bytes looked like EUC, but a declared charset other than EUC-JP takes
                     // precedence for decoding.
                     src = System.Text.Encoding.GetEncoding("EUC-JP").GetString(dat);
                     cset = GetCharSet(src);
                     // charsetが指定されていなかったら何もしない charsetが"EUC-JP"だったら何もしない デフォルトと違っていたら"EUC-JP"に変更
-                    if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cset, "", false) != 0 && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cset.ToUpper(), "EUC-JP", false) != 0)
+                    if (cset != "" && cset.ToUpper() != "EUC-JP")
                     {
                         try
                         {
                             src = System.Text.Encoding.GetEncoding(cset).GetString(dat);
                         }
-                        catch (Exception ex)
+                        catch (Exception)
                         {
-                            ProjectData.SetProjectError(ex);
-                            Exception e = ex;
                             // An unknown charset name is dropped here, so the write path below
                             // falls back to EUC-JP.
                             cset = "";
-                            ProjectData.ClearProjectError();
                         }
                     }
                 }
-                else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "UNICODE", false) == 0)
+                else if (cod == "UNICODE")
                 { src = System.Text.Encoding.GetEncoding("UNICODE").GetString(dat); }
-                else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "UTF7", false) == 0)
+                else if (cod == "UTF7")
                 { src = System.Text.Encoding.GetEncoding("UTF-7").GetString(dat); }
-                else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "UTF8", false) == 0)
+                else if (cod == "UTF8")
                 { src = System.Text.Encoding.GetEncoding("UTF-8").GetString(dat); }
-                string htm_org;
-                htm_org = src;
+                string htm_org = src;
 
                 // An unrecognised code leaves src empty, so nothing is rewritten and dat is
                 // returned as is.
-                if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(htm_org, "", false) != 0)
+                if (htm_org != "")
                 {
                     if (chgList != null)
                     {
@@ -173,18 +159,18 @@ namespace NonUrlCheck
                         // The Collection is 1-based. Each item holds flg, org and nxt at indices 0
                         // to 2. When flg is "1", nxt is used as given and "/" is also allowed
                         // before org. Otherwise lpath is put in front of nxt.
-                        for (int loopTo = chgList.Count, i = 1; i <= loopTo; i++)
+                        for (int i = 1; i <= chgList.Count; i++)
                         {
-                            flg = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(NewLateBinding.LateIndexGet(chgList[i], new object[] { 0 }, null));
-                            org = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(NewLateBinding.LateIndexGet(chgList[i], new object[] { 1 }, null));
-                            nxt = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(NewLateBinding.LateIndexGet(chgList[i], new object[] { 2 }, null));
+                            flg = Conversions.ToString(NewLateBinding.LateIndexGet(chgList[i], new object[] { 0 }, null));
+                            org = Conversions.ToString(NewLateBinding.LateIndexGet(chgList[i], new object[] { 1 }, null));
+                            nxt = Conversions.ToString(NewLateBinding.LateIndexGet(chgList[i], new object[] { 2 }, null));
 
 
                             // The content type is matched by a case-sensitive substring. A type
                             // with neither "html" nor "css" leaves the text unchanged.
                             if (ctp.IndexOf("html") >= 0)
                             {
-                                if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(flg, "1", false) == 0)
+                                if (flg == "1")
                                 {
                                     // html変換（url除く）------------------------------------------------------------------------
                                     htm_org = ReplaceUrl(htm_org, org, nxt, new[] { "=\"", "='", "=", "/" }, new[] { "\"", "'", ">", " " });
@@ -197,7 +183,7 @@ namespace NonUrlCheck
                             }
                             else if (ctp.IndexOf("css") >= 0)
                             {
-                                if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(flg, "1", false) == 0)
+                                if (flg == "1")
                                 {
                                     // css変換（url除く）------------------------------------------------------------------------
                                     htm_org = ReplaceUrl(htm_org, org, nxt, new[] { "(\"", "('", "(", "/" }, new[] { "\")", "')", ")" });
@@ -226,44 +212,41 @@ namespace NonUrlCheck
 
                     // Re-encode only when some link changed, so untouched content is returned
                     // byte-for-byte as it came in.
-                    if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(htm_org, src, false) != 0)
+                    if (htm_org != src)
                     {
-                        if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "SJIS", false) == 0)
+                        if (cod == "SJIS")
                         { rt = System.Text.Encoding.GetEncoding("SHIFT-JIS").GetBytes(htm_org); }
-                        else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "JIS", false) == 0)
+                        else if (cod == "JIS")
                         { rt = System.Text.Encoding.GetEncoding("ISO-2022-JP").GetBytes(htm_org); }
-                        else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "EUC", false) == 0)
+                        else if (cod == "EUC")
                         {
                             // charsetが指定されていなかったらなにもしない charsetが"EUC-JP"だったら何もしない デフォルトと違っていたら変更する
-                            if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cset, "", false) != 0 && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cset.ToUpper(), "EUC-JP", false) != 0)
+                            if (cset != "" && cset.ToUpper() != "EUC-JP")
                             {
                                 try
                                 {
                                     // If this fails, rt keeps the original bytes.
                                     rt = System.Text.Encoding.GetEncoding(cset).GetBytes(htm_org);
                                 }
-                                catch (Exception ex)
+                                catch (Exception)
                                 {
-                                    ProjectData.SetProjectError(ex);
-                                    Exception e = ex;
-                                    ProjectData.ClearProjectError();
                                 }
                             }
                             else
                             { rt = System.Text.Encoding.GetEncoding("EUC-JP").GetBytes(htm_org); }
                         }
-                        else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "UNICODE", false) == 0)
+                        else if (cod == "UNICODE")
                         { rt = System.Text.Encoding.GetEncoding("UNICODE").GetBytes(htm_org); }
-                        else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "UTF7", false) == 0)
+                        else if (cod == "UTF7")
                         { rt = System.Text.Encoding.GetEncoding("UTF-7").GetBytes(htm_org); }
-                        else if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(cod, "UTF8", false) == 0)
+                        else if (cod == "UTF8")
                         { rt = System.Text.Encoding.GetEncoding("UTF-8").GetBytes(htm_org); }
                     }
                 }
 
                 // The file is written back only when this method read it itself and the text
                 // changed. Content passed in by the caller is only returned.
-                if (wflg & Microsoft.VisualBasic.CompilerServices.Operators.CompareString(htm_org, src, false) != 0)
+                if (wflg & htm_org != src)
                 { WriteBinary_A(fpath, rt); }
             }
 
@@ -317,11 +300,9 @@ namespace NonUrlCheck
                     }
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
                 // Any failure is swallowed and the result is "".
-                ProjectData.SetProjectError(ex);
-                ProjectData.ClearProjectError();
             }
             return "";
         }
@@ -329,19 +310,19 @@ namespace NonUrlCheck
         // ローカルにsaveする際にQuery_Stringを適切に処理
         public static string QueryToLocal(string url)
         {
-            if (url != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(url, "", false) != 0)
+            if (url != null && url != "")
             {
                 // For example, "?id=5&p=2" becomes "_id=5_p=2". Null or empty input is returned
                 // unchanged.
-                url = Microsoft.VisualBasic.Strings.Replace(url, "?", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);   // 表示文字
-                url = Microsoft.VisualBasic.Strings.Replace(url, ":", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);   // ファイル名不適合
-                url = Microsoft.VisualBasic.Strings.Replace(url, "/", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);   // ファイル名不適合
-                url = Microsoft.VisualBasic.Strings.Replace(url, @"\", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);  // ファイル名不適合
-                url = Microsoft.VisualBasic.Strings.Replace(url, "&", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);   // ファイル名不適合
-                url = Microsoft.VisualBasic.Strings.Replace(url, "<", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);   // ファイル名不適合
-                url = Microsoft.VisualBasic.Strings.Replace(url, ">", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);   // ファイル名不適合
-                url = Microsoft.VisualBasic.Strings.Replace(url, "\"", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);  // ファイル名不適合
-                url = Microsoft.VisualBasic.Strings.Replace(url, "|", "_", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);   // ファイル名不適合
+                url = url.Replace("?", "_");   // 表示文字
+                url = url.Replace(":", "_");   // ファイル名不適合
+                url = url.Replace("/", "_");   // ファイル名不適合
+                url = url.Replace(@"\", "_");  // ファイル名不適合
+                url = url.Replace("&", "_");   // ファイル名不適合
+                url = url.Replace("<", "_");   // ファイル名不適合
+                url = url.Replace(">", "_");   // ファイル名不適合
+                url = url.Replace("\"", "_");  // ファイル名不適合
+                url = url.Replace("|", "_");   // ファイル名不適合
                 // Two queries that share their first 32 characters map to the same name.
                 if (url.Length > 32) url = url.Substring(0, 32) + "...";
             }
@@ -350,7 +331,7 @@ namespace NonUrlCheck
         // ローカルにsaveする際にHTTPを適切に処理
         public static string HttpToLocal(string url)
         {
-            if (url != null && Microsoft.VisualBasic.CompilerServices.Operators.CompareString(url, "", false) != 0)
+            if (url != null && url != "")
             {
                 if (url.ToLower().IndexOf("http://") == 0)
                 { url = url.Substring("http://".Length); }
@@ -358,13 +339,13 @@ namespace NonUrlCheck
                 { url = url.Substring("file://".Length); }
                 else if (url.ToLower().IndexOf("https://") == 0)
                 { url = url.Substring("https://".Length); }
-                while (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(url.Substring(0, 1), "/", false) == 0 | Microsoft.VisualBasic.CompilerServices.Operators.CompareString(url.Substring(0, 1), @"\", false) == 0)
+                while (url.Substring(0, 1) == "/" | url.Substring(0, 1) == @"\")
                 {
                     url = url.Substring(1);
                 }
-                if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(url.Substring(1, 1), ":", false) == 0)
+                if (url.Substring(1, 1) == ":")
                 { url = url.Substring(2); }
-                while (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(url.Substring(0, 1), "/", false) == 0 | Microsoft.VisualBasic.CompilerServices.Operators.CompareString(url.Substring(0, 1), @"\", false) == 0)
+                while (url.Substring(0, 1) == "/" | url.Substring(0, 1) == @"\")
                 {
                     url = url.Substring(1);
                 }
@@ -394,7 +375,7 @@ namespace NonUrlCheck
                     var ret2 = ret1.TrimEnd(new char[] { });
                     if (ret1.Length >= len) { ret1 = ret1.Substring(checked(ret1.Length - len), len); }
                     if (ret2.Length >= len) { ret2 = ret2.Substring(checked(ret2.Length - len), len); }
-                    if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(ret1, sep1[i], false) == 0 | Microsoft.VisualBasic.CompilerServices.Operators.CompareString(ret2, sep1[i], false) == 0)
+                    if (ret1 == sep1[i] | ret2 == sep1[i])
                     {
                         rs = true;
                         break;
@@ -416,7 +397,7 @@ namespace NonUrlCheck
                         var ret2 = ret1.TrimStart(new char[] { });
                         if (ret1.Length >= len) { ret1 = ret1.Substring(0, len); }
                         if (ret2.Length >= len) { ret2 = ret2.Substring(0, len); }
-                        if (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(ret1, sep2[i], false) == 0 | Microsoft.VisualBasic.CompilerServices.Operators.CompareString(ret2, sep2[i], false) == 0)
+                        if (ret1 == sep2[i] | ret2 == sep2[i])
                         {
                             rs = true;
                             break;
@@ -504,30 +485,22 @@ namespace NonUrlCheck
         {
             Stream sr = null;
             BinaryReader br = null;
-            var woe = new byte[0];
+            var dat = new byte[0];
             try
             {
                 // ファイルを開く
                 sr = new FileStream(fpath, FileMode.Open, FileAccess.Read);
                 br = new BinaryReader(sr);
                 // The checked cast throws OverflowException for files larger than int range.
-                woe = new byte[checked((int)(sr.Length - 1L) + 1)];
-                br.Read(woe, 0, woe.Length);
-            }
-            catch (Exception ex)
-            {
-                ProjectData.SetProjectError(ex);
-                Exception e = ex;
-                // The exception goes on to the caller after it is recorded. The finally block
-                // still closes both streams.
-                throw e;
+                dat = new byte[checked((int)sr.Length)];
+                br.Read(dat, 0, dat.Length);
             }
             finally
             {
                 if (br != null) br.Close();
                 if (sr != null) sr.Close();
             }
-            return woe;
+            return dat;
         }
 
         // バイナリファイルをsave
@@ -542,12 +515,6 @@ namespace NonUrlCheck
                 sr = new FileStream(fpath, FileMode.Create, FileAccess.Write);     // FileMode.Create:常に新規作成(既存ファイルは上書き)
                 br = new BinaryWriter(sr);
                 br.Write(dt);
-            }
-            catch (Exception ex)
-            {
-                ProjectData.SetProjectError(ex);
-                Exception e = ex;
-                throw e;
             }
             finally
             {
