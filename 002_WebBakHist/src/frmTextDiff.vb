@@ -83,9 +83,6 @@ Public Class frmTextDiff
             Dim buf1 As String = ""
             Dim buf2 As String = ""
 
-            Dim nowDir As String
-            nowDir = System.AppDomain.CurrentDomain.BaseDirectory
-
             If pathOLD IsNot Nothing AndAlso pathOLD <> "" Then
                 ' The file read is pathURL & pathOLD & pathURP & pathFIL, while the text box shows
                 ' the path without pathURL. A missing file leaves the buffer empty.
@@ -183,9 +180,6 @@ Public Class frmTextDiff
             Dim buf2 As String = ""
 
             Dim saitekiList(,) As String
-
-            Dim nowDir As String
-            nowDir = System.AppDomain.CurrentDomain.BaseDirectory
 
             If pathOLD IsNot Nothing AndAlso pathOLD <> "" Then
                 If File.Exists(pathURL & pathOLD & pathURP & pathFIL) = True Then
@@ -391,7 +385,6 @@ Public Class frmTextDiff
         Dim bufText As String
         Try
             Dim bufBin() As Byte
-            ReDim bufBin(-1)
 
             fs = File.Open(fpath, FileMode.Open, FileAccess.Read)
             sr = New BinaryReader(fs)
@@ -409,18 +402,18 @@ Public Class frmTextDiff
                     bufText = objDiff.JIS_To_VbUnicode(bufBin)
                 Case "EUC"
                     bufText = objDiff.EUC_To_VbUnicode(bufBin)
-                    Dim html As String
-                    html = GetCharSet(bufText)
+                    Dim CharSet As String
+                    CharSet = GetCharSet(bufText)
                     ' When the page declares a charset other than EUC-JP, the raw bytes are
                     ' decoded again with that name. An unknown name throws and is ignored, which
                     ' keeps the EUC result.
-                    Select Case html.ToUpper()
+                    Select Case CharSet.ToUpper()
                         Case ""
                         Case "EUC-JP"
                         Case Else
                             'ｷｬﾗｸﾀｰ表示
                             Try
-                                bufText = System.Text.Encoding.GetEncoding(html).GetString(bufBin)
+                                bufText = System.Text.Encoding.GetEncoding(CharSet).GetString(bufBin)
                             Catch ex As Exception
                             End Try
                     End Select
@@ -459,7 +452,6 @@ Public Class frmTextDiff
     ''' </summary>
     Private Function GetCharSet(ByVal html As String) As String
         Dim CharSet As String = ""
-        Dim bufs As String
         Dim POS As Integer = -1
         Dim sPOS As Integer
         Dim ePOS As Integer
@@ -488,8 +480,7 @@ Public Class frmTextDiff
                             'CharSetを返す
                             CharSet = CharSet.Substring(sPOS + 8)
                             CharSet = CharSet.Trim(""""c, "'"c, " "c, "/"c, "<"c, ">"c)
-                            bufs = CharSet
-                            Return bufs
+                            Return CharSet
                         End If
                     End If
                 End If
@@ -533,10 +524,10 @@ Public Class frmTextDiff
     ''' line. A size that is a multiple of 32 ends in CRLF, and the binary comparison trims that.
     ''' </summary>
     Public Function ByteToString(ByRef bytDt() As Byte) As String
-        Dim bFlag As Long
+        Dim i As Long
         Dim strDt As New System.Text.StringBuilder("")
-        For bFlag = 0 To UBound(bytDt)
-            Dim byteVal As Integer = bytDt(bFlag)
+        For i = 0 To UBound(bytDt)
+            Dim byteVal As Integer = bytDt(i)
             Dim hexStr As String
             If byteVal < 16 Then
                 hexStr = "0" & Hex(byteVal)
@@ -546,7 +537,7 @@ Public Class frmTextDiff
 
             strDt.Append(hexStr)
 
-            If (bFlag + 1) Mod 32 = 0 Then
+            If (i + 1) Mod 32 = 0 Then
                 strDt.Append(vbCrLf)
             End If
 

@@ -21,11 +21,11 @@ Public Class frmViewDiff
         ' 発生場所のファンクション名を取得する
         Dim strThisFunctionName As String = trc.GetFrame(0).GetMethod().Name
 
-        Dim Top As Integer
-        Dim Left As Integer
-        Dim Width As Integer
-        Dim Height As Integer
-        Dim State As FormWindowState
+        Dim tp As Integer
+        Dim lft As Integer
+        Dim wdth As Integer
+        Dim hght As Integer
+        Dim pos As FormWindowState
 
         Try
             WriteTraceLog(strThisNameSpaceAndClass & "-----START-----", Nothing)
@@ -38,12 +38,12 @@ Public Class frmViewDiff
             Dim frm_size As New clsFormInfo
             ' Bounds are read back under this form's Name. The designer sets StartPosition to
             ' Manual so Left and Top are honoured.
-            frm_size.ReadFromSize(Me.Name, Left, Top, Width, Height, State)
-            Me.Left = Left
-            Me.Top = Top
-            Me.Width = Width
-            Me.Height = Height
-            Me.WindowState = State
+            frm_size.ReadFromSize(Me.Name, lft, tp, wdth, hght, pos)
+            Me.Left = lft
+            Me.Top = tp
+            Me.Width = wdth
+            Me.Height = hght
+            Me.WindowState = pos
 
             txtFpathOLD.Text = ""
             txtFpathNEW.Text = ""
@@ -76,11 +76,6 @@ Public Class frmViewDiff
             ' The timer is disabled first so navigation runs once and is not retried on failure.
             tmrInit.Enabled = False
 
-            Dim html_old As String = ""
-            Dim html_new As String = ""
-            Dim BaseDir As String
-
-            BaseDir = AppDomain.CurrentDomain.BaseDirectory
             If pathOLD IsNot Nothing AndAlso pathOLD <> "" Then
                 ' The browser gets pathURL in front of the same path that the text box shows.
                 WebOLD.Navigate(pathURL & pathOLD & pathURP & pathFIL)
@@ -123,7 +118,6 @@ Public Class frmViewDiff
             Dim html_bin() As Byte
             Dim EncCode As String
             Dim strCharSet As String
-            ReDim html_bin(-1)
 
             fs = File.Open(fpath, FileMode.Open, FileAccess.Read)
             'BinaryReaderを作成する
@@ -178,7 +172,6 @@ Public Class frmViewDiff
     '--------------------------------------------------------------------------------
     Private Function GetCharSet(ByVal html As String) As String
         Dim tmp_charset As String = ""
-        Dim charSetStartRn As String
 
         Dim posStart As Integer = -1
         Dim posMeta As Integer
@@ -217,8 +210,7 @@ Public Class frmViewDiff
                             ' ends. For example, content="text/html; charset=shift_jis"> becomes
                             ' shift_jis.
                             tmp_charset = tmp_charset.Trim(New Char() {"""", "'", " ", "/", "<", ">"})
-                            charSetStartRn = tmp_charset
-                            Return charSetStartRn
+                            Return tmp_charset
                         End If
                     End If
                 End If
@@ -254,7 +246,7 @@ Public Class frmViewDiff
                 sbTmp.Append(vbCrLf)
             End If
         Next
-        Return CStr(sbTmp.ToString)
+        Return sbTmp.ToString
 
     End Function
 
