@@ -39,18 +39,17 @@ Public Class clsFolComp
             Throw New Exception("Drive Not Found(" & System.IO.Path.GetPathRoot(pt) & ")")
         End If
 
-        Dim lFso, une, unaj As String
+        Dim field1, field2 As String
         Dim fl As String
         For i As Integer = 0 To UBound(fLs)
             fl = fLs(i)
             ptLen = fLs(i).Length
             If fLs(i).Substring(ptLen - 1) <> "\" Then
-                lFso = ""
-                une = ""
-                unaj = ""
+                field1 = ""
+                field2 = ""
                 ReDim Preserve rtLs(UBound(rtLs) + 1)
                 fl = fl.Substring(pt.TrimEnd("\"c, "/"c).Length + 1)
-                rtLs(UBound(rtLs)) = fl & vbTab & une & vbTab & unaj
+                rtLs(UBound(rtLs)) = fl & vbTab & field1 & vbTab & field2
             End If
         Next i
         GetFList = rtLs
