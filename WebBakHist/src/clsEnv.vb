@@ -119,7 +119,7 @@ Public Class clsEnv
         Public DiffNomi As Boolean = True
         Public DiffNomi2 As Boolean = True
 
-        Public UrlLevel As String = CStr(100)
+        Public UrlLevel As String = "100"
         Public DefaultIndex As String = "index.html"
         ''' <summary>
         ''' Each entry is "element,attribute,category", and the third part here is lnk, img or etc.
